@@ -531,6 +531,8 @@ Partial Public Class mFrmMT2163
 
 
             'Formのクローズ
+            ' Mono ignores Close on a disabled form, and the designer leaves this form disabled.
+            Me.Enabled = True
             Me.Close()
 
         End With
