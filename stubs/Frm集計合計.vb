@@ -37,7 +37,8 @@ Namespace Frm集計合計
         Public mintTENPO_Free_MAX As Integer
 
         Private Const mlngMaxCode As Long = 999999999
-        Private mobjPass As Object
+        Private mtskQuery As Threading.Tasks.Task(Of DataTable)
+        Private WithEvents tmrWait As New Timer With {.Interval = 50}
         Private WithEvents btnCancel As New Button With {.Text = "キャンセル", .Location = New Point(110, 50), .Size = New Size(100, 28)}
 
         Public Sub New()
@@ -71,19 +72,21 @@ Namespace Frm集計合計
             Return DialogResult.OK
         End Function
 
-        Protected Overrides Async Sub OnShown(ByVal e As EventArgs)
+        Protected Overrides Sub OnShown(ByVal e As EventArgs)
             MyBase.OnShown(e)
-            mobjPass = New Object
-            Dim objPass As Object = mobjPass
-            Dim dtb As DataTable = Await Threading.Tasks.Task.Run(Function() FncQuery())
-            If objPass Is mobjPass Then
-                subSetResult(dtb)
-                Close()
-            End If
+            mtskQuery = Threading.Tasks.Task.Run(Function() FncQuery())
+            tmrWait.Start()
+        End Sub
+
+        Private Sub tmrWait_Tick(ByVal sender As Object, ByVal e As EventArgs) Handles tmrWait.Tick
+            If Not mtskQuery.IsCompleted Then Return
+            tmrWait.Stop()
+            subSetResult(mtskQuery.Result)
+            Close()
         End Sub
 
         Private Sub btnCancel_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btnCancel.Click
-            mobjPass = Nothing
+            tmrWait.Stop()
             gblnCancel = True
             Close()
         End Sub

@@ -103,7 +103,7 @@ Public Module Harness
     ''' Runs act on the first open window that matches, polling from the UI thread (modal loops
     ''' included).
     ''' </summary>
-    Public Sub WhenShown(ByVal match As Func(Of Form, Boolean), ByVal act As Action(Of Form))
+    Public Function WhenShown(ByVal match As Func(Of Form, Boolean), ByVal act As Action(Of Form)) As IDisposable
         Dim tmr As New Windows.Forms.Timer With {.Interval = 100}
         AddHandler tmr.Tick,
             Sub()
@@ -114,7 +114,8 @@ Public Module Harness
                 act(frm)
             End Sub
         tmr.Start()
-    End Sub
+        Return tmr
+    End Function
 
     ''' <summary>Reads an element of a Shift_JIS XML file (the settings or the definition).</summary>
     Public Function XmlValue(ByVal strFile As String, ByVal name As String) As String
@@ -137,16 +138,25 @@ Public Module Harness
         Return AllControls(frm).OfType(Of Button).First(Function(b) b.Text = text)
     End Function
 
-    ''' <summary>Answers the next save dialog with the path, or cancels it when path is Nothing.</summary>
-    Public Sub AnswerSaveDialog(ByVal path As String)
-        WhenShown(Function(f) f.GetType().Name = "DialogForm",
-                  Sub(frm)
+    ''' <summary>Answers the next save dialog with the path, or cancels it when path is Nothing; dispose to stop waiting.</summary>
+    Public Function AnswerSaveDialog(ByVal path As String) As IDisposable
+        Return WhenShown(Function(f) f.GetType().Name = "DialogForm",
+                         Sub(frm)
                       If path Is Nothing Then
                           ButtonOf(frm, "Cancel").PerformClick()
                           Return
                       End If
                       AllControls(frm).OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = path
                       ButtonOf(frm, "Save").PerformClick()
+                  End Sub)
+    End Function
+
+    ''' <summary>Closes the next message box and hands its text to read.</summary>
+    Public Sub AnswerMessageBox(ByVal read As Action(Of String))
+        WhenShown(Function(f) f.GetType().Name = "MessageBoxForm",
+                  Sub(frm)
+                      read(CStr(frm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm)))
+                      frm.Close()
                   End Sub)
     End Sub
 
