@@ -950,10 +950,10 @@ Partial Public Class mFrmMT2163
                     wstrCSV_Rec = wstrCSV_Rec & " ,"
                     wstrCSV_Rec = wstrCSV_Rec & " ,"
                     ' The credit amount is cash tender less its tax share and less the net reform
-                    ' amounts of departments 909, 901, 905 and 906. Example: TEN01 54000, WK1_67
+                    ' amounts of departments 909, 901, 902, 905 and 906. Example: TEN01 54000, WK1_67
                     ' 4000, wkiaz01 10000 and the others 0 give 40000, while the debit stays
                     ' 54000.
-                    wstrCSV_Rec = wstrCSV_Rec & Format(CDec(curRow("TEN01")) - WK1_67 - wkiaz02 - wkiaz04 - wkiaz01 - wkiaz05, "#0") & ","
+                    wstrCSV_Rec = wstrCSV_Rec & Format(CDec(curRow("TEN01")) - WK1_67 - wkiaz02 - wkiaz03 - wkiaz04 - wkiaz01 - wkiaz05, "#0") & ","
                     wstrCSV_Rec = wstrCSV_Rec & " ,"
                     wstrCSV_Rec = wstrCSV_Rec & " ,"
                     wstrCSV_Rec = wstrCSV_Rec & " ,"
