@@ -53,7 +53,7 @@ Public Class FrmOB0103_設定
     End Sub
 
     Private Sub btn保存_Click(ByVal sender As Object, ByVal e As EventArgs) Handles btn保存.Click
-        Dim objData As Object = New mFrmMT2163.XmlData
+        Dim objData As ValueType = New mFrmMT2163.XmlData
         For Each row As DataGridViewRow In dgv項目.Rows
             GetType(mFrmMT2163.XmlData).GetField(row.Cells(0).Value).SetValue(objData, CStr(row.Cells(1).Value))
         Next
