@@ -97,31 +97,10 @@ Namespace Frm集計合計
             gblnCancel = False
         End Sub
 
-        Private Shared Function Fnc基本列(ByVal k As Integer) As String
-            Select Case k
-                Case 1 : Return "S_DATE"
-                Case 3 : Return "TENPO"
-                Case 4 : Return "REGNO"
-                Case 12 : Return "KYAKU"
-                Case 16 : Return "DENP"
-                Case 22 : Return "DATA2"
-                Case 23 : Return "DATA3"
-            End Select
-            Return Nothing
-        End Function
-
-        Private Shared Function Fnc出力名(ByVal k As Integer) As String
-            Select Case k
-                Case 1 : Return "GDATE"
-                Case 3 : Return "GTENPO"
-                Case 4 : Return "GREGNO"
-                Case 12 : Return "GKAYKU"
-                Case 16 : Return "GDENP"
-                Case 22 : Return "GDATA2"
-                Case 23 : Return "GDATA3"
-            End Select
-            Return Nothing
-        End Function
+        ''' <summary>The column of gPara基本(k) and its output name.</summary>
+        Private Shared ReadOnly m基本列 As New Dictionary(Of Integer, String()) From {
+            {1, {"S_DATE", "GDATE"}}, {3, {"TENPO", "GTENPO"}}, {4, {"REGNO", "GREGNO"}}, {12, {"KYAKU", "GKAYKU"}},
+            {16, {"DENP", "GDENP"}}, {22, {"DATA2", "GDATA2"}}, {23, {"DATA3", "GDATA3"}}}
 
         ''' <summary>The summed columns of gPara取得(k), as "expression AS name".</summary>
         Private Shared Function Fnc取得列(ByVal k As Integer) As String()
@@ -151,10 +130,9 @@ Namespace Frm集計合計
             Dim lstGroup As New List(Of String)
             Dim intGroup As New SortedList(Of Integer, Integer)
 
-            For k As Integer = 0 To gPara基本.Length - 1
-                If Fnc基本列(k) Is Nothing Then Continue For
+            For Each k As Integer In m基本列.Keys
                 If gPara基本(k).blnWhereFlag Then
-                    lstWhere.Add(Fnc基本列(k) & " BETWEEN @FROM" & k & " AND @TO" & k)
+                    lstWhere.Add(m基本列(k)(0) & " BETWEEN @FROM" & k & " AND @TO" & k)
                     cmd.Parameters.AddWithValue("@FROM" & k, gPara基本(k).lngFrom)
                     cmd.Parameters.AddWithValue("@TO" & k, gPara基本(k).lngTo)
                 End If
@@ -169,8 +147,8 @@ Namespace Frm集計合計
                 lstWhere.Add("TENPO IN (" & Join(lstTenpo.ToArray(), ", ") & ")")
             End If
             For Each k As Integer In intGroup.Values
-                lstSelect.Add(Fnc基本列(k) & " AS " & Fnc出力名(k))
-                lstGroup.Add(Fnc基本列(k))
+                lstSelect.Add(m基本列(k)(0) & " AS " & m基本列(k)(1))
+                lstGroup.Add(m基本列(k)(0))
             Next
             For k As Integer = 0 To gPara取得.Length - 1
                 If gPara取得(k).blnGetFlag Then lstSelect.AddRange(Fnc取得列(k))
