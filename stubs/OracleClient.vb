@@ -60,19 +60,15 @@ Namespace System.Data.OracleClient
         Public Connection As OracleConnection
         Public ReadOnly Parameters As New OracleParameterCollection
 
-        Private Function FncMySqlCommand() As MySqlCommand
-            Dim cmd As New MySqlCommand(CommandText, Connection.mConn)
-            cmd.Parameters.AddRange(Parameters.mList.ToArray())
-            Return cmd
-        End Function
-
         ''' <summary>
         ''' Reads the whole result into memory and frees the connection before returning, since the
         ''' program opens a new reader on the same connection without closing the last one.
         ''' </summary>
         Public Function ExecuteReader() As OracleDataReader
             Dim dtb As New DataTable
-            Using cmd As MySqlCommand = FncMySqlCommand(), dr As MySqlDataReader = cmd.ExecuteReader()
+            Dim cmd As New MySqlCommand(CommandText, Connection.mConn)
+            cmd.Parameters.AddRange(Parameters.mList.ToArray())
+            Using dr As MySqlDataReader = cmd.ExecuteReader()
                 For i As Integer = 0 To dr.FieldCount - 1
                     dtb.Columns.Add(dr.GetName(i), dr.GetFieldType(i))
                 Next
@@ -83,12 +79,6 @@ Namespace System.Data.OracleClient
                 End While
             End Using
             Return New OracleDataReader(dtb)
-        End Function
-
-        Public Function ExecuteNonQuery() As Integer
-            Using cmd As MySqlCommand = FncMySqlCommand()
-                Return cmd.ExecuteNonQuery()
-            End Using
         End Function
 
     End Class
@@ -110,12 +100,6 @@ Namespace System.Data.OracleClient
         Default Public ReadOnly Property Item(ByVal intIndex As Integer) As Object
             Get
                 Return mTable.Rows(mintRow)(intIndex)
-            End Get
-        End Property
-
-        Default Public ReadOnly Property Item(ByVal strName As String) As Object
-            Get
-                Return mTable.Rows(mintRow)(strName)
             End Get
         End Property
 
