@@ -2493,7 +2493,7 @@ Partial Public Class mFrmMT2163
                                 ' The DKUBN 3 department amounts are split per row by T.KYAKU.
                                 ' Each lookup runs only when the summary row found a DKUBN 3
                                 ' amount for that department.
-                                strSQL = strSQL & " AND T.KYAKU =" & Format(CLng(curRow("KYAKU")), "###0")
+                                strSQL = strSQL & " AND T.KYAKU =" & Format(CLng(curRow("CCD")), "###0")
                                 Try
                                     With cmdSQL
                                         .CommandText = strSQL
@@ -2523,7 +2523,7 @@ Partial Public Class mFrmMT2163
                                 strSQL = strSQL & " AND T.TENPO = M.TENPO"
                                 strSQL = strSQL & " AND T.DENP  = M.DENP"
                                 strSQL = strSQL & " AND M.BUMON = 901"
-                                strSQL = strSQL & " AND T.KYAKU =" & Format(CLng(curRow("KYAKU")), "#0")
+                                strSQL = strSQL & " AND T.KYAKU =" & Format(CLng(curRow("CCD")), "#0")
                                 Try
                                     With cmdSQL
                                         .CommandText = strSQL
@@ -2553,7 +2553,7 @@ Partial Public Class mFrmMT2163
                                 strSQL = strSQL & " AND T.TENPO = M.TENPO"
                                 strSQL = strSQL & " AND T.DENP  = M.DENP"
                                 strSQL = strSQL & " AND M.BUMON = 902"
-                                strSQL = strSQL & " AND T.KYAKU =" & Format(CInt(curRow("KYAKU")), "#0")
+                                strSQL = strSQL & " AND T.KYAKU =" & Format(CInt(curRow("CCD")), "#0")
                                 Try
                                     With cmdSQL
                                         .CommandText = strSQL
@@ -2583,7 +2583,7 @@ Partial Public Class mFrmMT2163
                                 strSQL = strSQL & " AND T.TENPO = M.TENPO"
                                 strSQL = strSQL & " AND T.DENP  = M.DENP"
                                 strSQL = strSQL & " AND M.BUMON = 905"
-                                strSQL = strSQL & " AND T.KYAKU =" & Format(CLng(curRow("KYAKU")), "#0")
+                                strSQL = strSQL & " AND T.KYAKU =" & Format(CLng(curRow("CCD")), "#0")
                                 Try
                                     With cmdSQL
                                         .CommandText = strSQL
@@ -2613,7 +2613,7 @@ Partial Public Class mFrmMT2163
                                 strSQL = strSQL & " AND T.TENPO = M.TENPO"
                                 strSQL = strSQL & " AND T.DENP  = M.DENP"
                                 strSQL = strSQL & " AND M.BUMON = 906"
-                                strSQL = strSQL & " AND T.KYAKU =" & Format(CLng(curRow("KYAKU")), "#0")
+                                strSQL = strSQL & " AND T.KYAKU =" & Format(CLng(curRow("CCD")), "#0")
                                 Try
                                     With cmdSQL
                                         .CommandText = strSQL
@@ -2647,7 +2647,7 @@ Partial Public Class mFrmMT2163
                                 strSQL = strSQL & " AND T.TENPO = M.TENPO"
                                 strSQL = strSQL & " AND T.DENP  = M.DENP"
                                 strSQL = strSQL & " AND M.TAXKUBN = 2"
-                                strSQL = strSQL & " AND T.KYAKU =" & Format(CLng(curRow("KYAKU")), "#0")
+                                strSQL = strSQL & " AND T.KYAKU =" & Format(CLng(curRow("CCD")), "#0")
                                 Try
                                     With cmdSQL
                                         .CommandText = strSQL
