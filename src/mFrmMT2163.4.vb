@@ -3578,6 +3578,26 @@ Partial Public Class mFrmMT2163
                             ' The receipt text adds the CCD and Wkameihn, which is "0" when the
                             ' lookup failed.
                             Wstr_Insho = "売掛入金 " & Format(CDec(curRow("DATE")) Mod 10000, "00/00") & " " & Format(curRow("CCD"), "#0") & " " & Wkameihn
+                            intName_Length = Wstr_Insho.Length
+                            If intName_Length > 28 Then
+                                wstrCSV_Rec = wstrCSV_Rec & Wstr_Insho.Substring(0, 28) & ","
+                            Else
+                                wstrCSV_Rec = wstrCSV_Rec & Wstr_Insho & ","
+                            End If
+                            wstrCSV_Rec = wstrCSV_Rec & ","
+                            wstrCSV_Rec = wstrCSV_Rec & ","
+                            '
+                            If gobjCommDB.pfcCSV_Write_Item(gstrPGMID, True, wstrCSV_Rec) Then
+
+                            Else
+                                With gobjCommDB
+                                    If .FncGET_MSG(20, 20) Then
+                                        MsgBox(.mstrMsg_1)
+                                    End If
+                                End With
+                                fncCSV_Write_Item = False
+                                Exit For
+                            End If
                         End If
                     End If
                 End If

@@ -135,6 +135,13 @@ Public Class CsvTests
     End Sub
 
     <Fact>
+    Public Sub CardGroupAbove29_WritesTheAccountReceipt()
+        Slip(1, 20261102, 1, 1, 1, 2, 0, 3000, 0, 2, 3000, data3:=30)
+        RunProgram(Sub(dlg) Export(dlg, "2026/11/02", "2026/11/02"))
+        Assert.Contains("11 1 0142 3000 / 0112 3000 売掛入金 11/02 1041 0", Journal())
+    End Sub
+
+    <Fact>
     Public Sub Registers_Below100TotalTheDay_From100TheCharges()
         Cash(1, 20261102, 1, 1080, 80, regno:=99)
         Cash(1, 20261102, 2, 2160, 160, regno:=100)
