@@ -124,8 +124,8 @@ Public Module ModOB0103_Main
         cmd.Parameters.AddWithValue("@TENPO", intTenpo)
         cmd.Parameters.AddWithValue("@S_DATE", intDate)
         Dim dr As OracleDataReader = cmd.ExecuteReader()
-        If dr.Read() Then Return CStr(dr(0))
-        Return ""
+        FncTenki_Get = If(dr.Read(), CStr(dr(0)), "")
+        dr.Close()
     End Function
 
 End Module

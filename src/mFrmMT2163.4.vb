@@ -19,9 +19,9 @@ Partial Public Class mFrmMT2163
         ' Walks every row of gdtbMain and writes journal CSV lines for each row whose DATE falls
         ' in the chosen range. Summary rows (REGNO 0) write the cash, point, voucher, tax, reform
         ' and register lines. REGNO 900 rows write credit lines. Rows with DKUBN below 29 write
-        ' charge lines. The result starts as True and becomes False only when the writer refuses a
-        ' line; the loop then stops at once. Nothing in this method removes lines that were
-        ' already written.
+        ' charge lines. The result starts as True and becomes False when the writer refuses a
+        ' line or a lookup query fails; the loop then stops at once. Nothing in this method
+        ' removes lines that were already written.
         fncCSV_Write_Item = True
         '
         Dim intLoopCnt As Integer
@@ -168,8 +168,7 @@ Partial Public Class mFrmMT2163
                         ' SUM wrapped in NVL always returns exactly one row, with 0 when nothing
                         ' matches. Read therefore gives a row whenever the query runs. A query
                         ' error lands in the Catch, is logged through psbログ出力ERR with the SQL
-                        ' text, and the export carries on with the value the target held before
-                        ' the query.
+                        ' text, and the export stops with the result False.
                         rdoRecSet = cmdSQL.ExecuteReader
 
                         ' レコードが無いときは、処理しない
@@ -178,9 +177,12 @@ Partial Public Class mFrmMT2163
                             ' DKUBN 3 amounts are taken out.
                             wkiaz01 = CDec(rdoRecSet.Item(0))
                         End If
+                        rdoRecSet.Close()
 
                     Catch oraEx As Exception
                         gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                        fncCSV_Write_Item = False
+                        Exit For
                     End Try
 
                     ' DKUBN 2 slips are the part that credit rows later split per T.DATA3. A
@@ -214,9 +216,12 @@ Partial Public Class mFrmMT2163
                             ' result.
                             W_DK2_01 = CDec(rdoRecSet.Item(0))
                         End If
+                        rdoRecSet.Close()
 
                     Catch oraEx As Exception
                         gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                        fncCSV_Write_Item = False
+                        Exit For
                     End Try
 
                     ' DKUBN 3 slips are the part that charge rows later split per KYAKU. A nonzero
@@ -245,9 +250,12 @@ Partial Public Class mFrmMT2163
                         If rdoRecSet.Read() Then
                             W_DK3_01 = CDec(rdoRecSet.Item(0))
                         End If
+                        rdoRecSet.Close()
 
                     Catch oraEx As Exception
                         gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                        fncCSV_Write_Item = False
+                        Exit For
                     End Try
                     ' 部門901
                     wkiaz02 = 0
@@ -273,9 +281,12 @@ Partial Public Class mFrmMT2163
                         If rdoRecSet.Read() Then
                             wkiaz02 = CDec(rdoRecSet.Item(0))
                         End If
+                        rdoRecSet.Close()
 
                     Catch oraEx As Exception
                         gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                        fncCSV_Write_Item = False
+                        Exit For
                     End Try
 
                     strSQL = " "
@@ -302,9 +313,12 @@ Partial Public Class mFrmMT2163
                         If rdoRecSet.Read() Then
                             W_DK2_02 = CDec(rdoRecSet.Item(0))
                         End If
+                        rdoRecSet.Close()
 
                     Catch oraEx As Exception
                         gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                        fncCSV_Write_Item = False
+                        Exit For
                     End Try
 
                     strSQL = " "
@@ -331,9 +345,12 @@ Partial Public Class mFrmMT2163
                         If rdoRecSet.Read() Then
                             W_DK3_02 = CDec(rdoRecSet.Item(0))
                         End If
+                        rdoRecSet.Close()
 
                     Catch oraEx As Exception
                         gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                        fncCSV_Write_Item = False
+                        Exit For
                     End Try
                     ' 部門902
                     wkiaz04 = 0
@@ -362,9 +379,12 @@ Partial Public Class mFrmMT2163
                             ' next block.
                             wkiaz03 = CDec(rdoRecSet.Item(0))
                         End If
+                        rdoRecSet.Close()
 
                     Catch oraEx As Exception
                         gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                        fncCSV_Write_Item = False
+                        Exit For
                     End Try
 
                     strSQL = " "
@@ -391,9 +411,12 @@ Partial Public Class mFrmMT2163
                         If rdoRecSet.Read() Then
                             W_DK2_03 = CDec(rdoRecSet.Item(0))
                         End If
+                        rdoRecSet.Close()
 
                     Catch oraEx As Exception
                         gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                        fncCSV_Write_Item = False
+                        Exit For
                     End Try
 
                     strSQL = " "
@@ -420,9 +443,12 @@ Partial Public Class mFrmMT2163
                         If rdoRecSet.Read() Then
                             W_DK3_03 = CDec(rdoRecSet.Item(0))
                         End If
+                        rdoRecSet.Close()
 
                     Catch oraEx As Exception
                         gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                        fncCSV_Write_Item = False
+                        Exit For
                     End Try
                     ' 部門905
                     wkiaz04 = 0
@@ -451,9 +477,12 @@ Partial Public Class mFrmMT2163
                         If rdoRecSet.Read() Then
                             wkiaz04 = CDec(rdoRecSet.Item(0))
                         End If
+                        rdoRecSet.Close()
 
                     Catch oraEx As Exception
                         gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                        fncCSV_Write_Item = False
+                        Exit For
                     End Try
 
                     strSQL = " "
@@ -480,9 +509,12 @@ Partial Public Class mFrmMT2163
                         If rdoRecSet.Read() Then
                             W_DK2_04 = CDec(rdoRecSet.Item(0))
                         End If
+                        rdoRecSet.Close()
 
                     Catch oraEx As Exception
                         gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                        fncCSV_Write_Item = False
+                        Exit For
                     End Try
 
                     strSQL = " "
@@ -509,9 +541,12 @@ Partial Public Class mFrmMT2163
                         If rdoRecSet.Read() Then
                             W_DK3_04 = CDec(rdoRecSet.Item(0))
                         End If
+                        rdoRecSet.Close()
 
                     Catch oraEx As Exception
                         gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                        fncCSV_Write_Item = False
+                        Exit For
                     End Try
                     ' 部門906
                     wkiaz05 = 0
@@ -537,9 +572,12 @@ Partial Public Class mFrmMT2163
                         If rdoRecSet.Read() Then
                             wkiaz05 = CDec(rdoRecSet.Item(0))
                         End If
+                        rdoRecSet.Close()
 
                     Catch oraEx As Exception
                         gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                        fncCSV_Write_Item = False
+                        Exit For
                     End Try
 
                     strSQL = " "
@@ -566,9 +604,12 @@ Partial Public Class mFrmMT2163
                         If rdoRecSet.Read() Then
                             W_DK2_05 = CDec(rdoRecSet.Item(0))
                         End If
+                        rdoRecSet.Close()
 
                     Catch oraEx As Exception
                         gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                        fncCSV_Write_Item = False
+                        Exit For
                     End Try
 
                     strSQL = " "
@@ -595,9 +636,12 @@ Partial Public Class mFrmMT2163
                         If rdoRecSet.Read() Then
                             W_DK3_05 = CDec(rdoRecSet.Item(0))
                         End If
+                        rdoRecSet.Close()
 
                     Catch oraEx As Exception
                         gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                        fncCSV_Write_Item = False
+                        Exit For
                     End Try
 
                     '売上-返品
@@ -636,9 +680,12 @@ Partial Public Class mFrmMT2163
                             If rdoRecSet.Read() Then
                                 wkiazk = CDec(rdoRecSet.Item(0))
                             End If
+                            rdoRecSet.Close()
 
                         Catch oraEx As Exception
                             gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                            fncCSV_Write_Item = False
+                            Exit For
                         End Try
                     Else
                         wkiazk = 0
@@ -665,9 +712,12 @@ Partial Public Class mFrmMT2163
                             If rdoRecSet.Read() Then
                                 wkiaz = CDec(rdoRecSet.Item(0))
                             End If
+                            rdoRecSet.Close()
 
                         Catch oraEx As Exception
                             gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                            fncCSV_Write_Item = False
+                            Exit For
                         End Try
                     Else
                         wkiaz = 0
@@ -708,9 +758,12 @@ Partial Public Class mFrmMT2163
                         If rdoRecSet.Read() Then
                             WHTEN01 = CDec(rdoRecSet.Item(0))
                         End If
+                        rdoRecSet.Close()
 
                     Catch oraEx As Exception
                         gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                        fncCSV_Write_Item = False
+                        Exit For
                     End Try
 
                     strSQL = " "
@@ -737,9 +790,12 @@ Partial Public Class mFrmMT2163
                         If rdoRecSet.Read() Then
                             WHTEN02 = CDec(rdoRecSet.Item(0))
                         End If
+                        rdoRecSet.Close()
 
                     Catch oraEx As Exception
                         gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                        fncCSV_Write_Item = False
+                        Exit For
                     End Try
 
                     strSQL = " "
@@ -766,9 +822,12 @@ Partial Public Class mFrmMT2163
                         If rdoRecSet.Read() Then
                             WHTEN03 = CDec(rdoRecSet.Item(0))
                         End If
+                        rdoRecSet.Close()
 
                     Catch oraEx As Exception
                         gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                        fncCSV_Write_Item = False
+                        Exit For
                     End Try
 
                     strSQL = " "
@@ -795,9 +854,12 @@ Partial Public Class mFrmMT2163
                         If rdoRecSet.Read() Then
                             WHTEN04 = CDec(rdoRecSet.Item(0))
                         End If
+                        rdoRecSet.Close()
 
                     Catch oraEx As Exception
                         gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                        fncCSV_Write_Item = False
+                        Exit For
                     End Try
 
                     strSQL = " "
@@ -824,9 +886,12 @@ Partial Public Class mFrmMT2163
                         If rdoRecSet.Read() Then
                             WHTEN05 = CDec(rdoRecSet.Item(0))
                         End If
+                        rdoRecSet.Close()
 
                     Catch oraEx As Exception
                         gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                        fncCSV_Write_Item = False
+                        Exit For
                     End Try
 
                     strSQL = " "
@@ -853,9 +918,12 @@ Partial Public Class mFrmMT2163
                         If rdoRecSet.Read() Then
                             WHTEN06 = CDec(rdoRecSet.Item(0))
                         End If
+                        rdoRecSet.Close()
 
                     Catch oraEx As Exception
                         gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                        fncCSV_Write_Item = False
+                        Exit For
                     End Try
                     '
                     '課税額
@@ -1767,9 +1835,12 @@ Partial Public Class mFrmMT2163
                                 If rdoRecSet.Read() Then
                                     WBRUMO_RE = CDec(rdoRecSet.Item(0))
                                 End If
+                                rdoRecSet.Close()
 
                             Catch oraEx As Exception
                                 gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                                fncCSV_Write_Item = False
+                                Exit For
                             End Try
                         End If
                         If W_DK2_02 <> 0 Then
@@ -1797,9 +1868,12 @@ Partial Public Class mFrmMT2163
                                 If rdoRecSet.Read() Then
                                     WBRUMO_RE2 = CDec(rdoRecSet.Item(0))
                                 End If
+                                rdoRecSet.Close()
 
                             Catch oraEx As Exception
                                 gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                                fncCSV_Write_Item = False
+                                Exit For
                             End Try
                         End If
                         If W_DK2_03 <> 0 Then
@@ -1827,9 +1901,12 @@ Partial Public Class mFrmMT2163
                                 If rdoRecSet.Read() Then
                                     WBRUMO_RE3 = CDec(rdoRecSet.Item(0))
                                 End If
+                                rdoRecSet.Close()
 
                             Catch oraEx As Exception
                                 gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                                fncCSV_Write_Item = False
+                                Exit For
                             End Try
                         End If
                         If W_DK2_04 <> 0 Then
@@ -1857,9 +1934,12 @@ Partial Public Class mFrmMT2163
                                 If rdoRecSet.Read() Then
                                     WBRUMO_RE4 = CDec(rdoRecSet.Item(0))
                                 End If
+                                rdoRecSet.Close()
 
                             Catch oraEx As Exception
                                 gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                                fncCSV_Write_Item = False
+                                Exit For
                             End Try
                         End If
                         If W_DK2_05 <> 0 Then
@@ -1887,9 +1967,12 @@ Partial Public Class mFrmMT2163
                                 If rdoRecSet.Read() Then
                                     WBRUMO_RE5 = CDec(rdoRecSet.Item(0))
                                 End If
+                                rdoRecSet.Close()
 
                             Catch oraEx As Exception
                                 gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                                fncCSV_Write_Item = False
+                                Exit For
                             End Try
                         End If
                         WHTEN = 0
@@ -1923,9 +2006,12 @@ Partial Public Class mFrmMT2163
                                 If rdoRecSet.Read() Then
                                     WHTEN = CDec(rdoRecSet.Item(0))
                                 End If
+                                rdoRecSet.Close()
 
                             Catch oraEx As Exception
                                 gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                                fncCSV_Write_Item = False
+                                Exit For
                             End Try
                         End If
                         '対象総計
@@ -2506,9 +2592,12 @@ Partial Public Class mFrmMT2163
                                     If rdoRecSet.Read() Then
                                         WBRUMO_RE = CDec(rdoRecSet.Item(0))
                                     End If
+                                    rdoRecSet.Close()
 
                                 Catch oraEx As Exception
                                     gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                                    fncCSV_Write_Item = False
+                                    Exit For
                                 End Try
                             End If
                             If W_DK3_02 <> 0 Then
@@ -2536,9 +2625,12 @@ Partial Public Class mFrmMT2163
                                     If rdoRecSet.Read() Then
                                         WBRUMO_RE2 = CDec(rdoRecSet.Item(0))
                                     End If
+                                    rdoRecSet.Close()
 
                                 Catch oraEx As Exception
                                     gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                                    fncCSV_Write_Item = False
+                                    Exit For
                                 End Try
                             End If
                             If W_DK3_03 <> 0 Then
@@ -2566,9 +2658,12 @@ Partial Public Class mFrmMT2163
                                     If rdoRecSet.Read() Then
                                         WBRUMO_RE3 = CDec(rdoRecSet.Item(0))
                                     End If
+                                    rdoRecSet.Close()
 
                                 Catch oraEx As Exception
                                     gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                                    fncCSV_Write_Item = False
+                                    Exit For
                                 End Try
                             End If
                             If W_DK3_04 <> 0 Then
@@ -2596,9 +2691,12 @@ Partial Public Class mFrmMT2163
                                     If rdoRecSet.Read() Then
                                         WBRUMO_RE4 = CDec(rdoRecSet.Item(0))
                                     End If
+                                    rdoRecSet.Close()
 
                                 Catch oraEx As Exception
                                     gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                                    fncCSV_Write_Item = False
+                                    Exit For
                                 End Try
                             End If
                             If W_DK3_05 <> 0 Then
@@ -2626,9 +2724,12 @@ Partial Public Class mFrmMT2163
                                     If rdoRecSet.Read() Then
                                         WBRUMO_RE5 = CDec(rdoRecSet.Item(0))
                                     End If
+                                    rdoRecSet.Close()
 
                                 Catch oraEx As Exception
                                     gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                                    fncCSV_Write_Item = False
+                                    Exit For
                                 End Try
                             End If
                             WHTEN = 0
@@ -2660,9 +2761,12 @@ Partial Public Class mFrmMT2163
                                     If rdoRecSet.Read() Then
                                         WHTEN = CDec(rdoRecSet.Item(0))
                                     End If
+                                    rdoRecSet.Close()
 
                                 Catch oraEx As Exception
                                     gobjCommDB.psbログ出力ERR(gstrPGMID, strSQL, Nothing)
+                                    fncCSV_Write_Item = False
+                                    Exit For
                                 End Try
                             End If
                             ' The per-customer reform total, taken out of the 5111 amount and

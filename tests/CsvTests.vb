@@ -142,6 +142,20 @@ Public Class CsvTests
     End Sub
 
     <Fact>
+    Public Sub LookupFailure_StopsTheJournalWithoutTheDoneMessage()
+        Cash(1, 20261102, 1, 1080, 80)
+        Sql("RENAME TABLE URTZM TO URTZM_GONE")
+        Dim message As String = Nothing
+        Try
+            RunProgram(Sub(dlg) message = Export(dlg, "2026/11/02", "2026/11/02"))
+        Finally
+            Sql("RENAME TABLE URTZM_GONE TO URTZM")
+        End Try
+        Assert.NotEqual(Msg(27), message)
+        Assert.Empty(Journal())
+    End Sub
+
+    <Fact>
     Public Sub Registers_Below100TotalTheDay_From100TheCharges()
         Cash(1, 20261102, 1, 1080, 80, regno:=99)
         Cash(1, 20261102, 2, 2160, 160, regno:=100)
