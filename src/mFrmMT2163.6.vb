@@ -463,7 +463,6 @@ Partial Public Class mFrmMT2163
                 .CntFP.cntsubFP_Disp(5)
 
                 mdecRec_Cnt = CDec(gdtbMain.Rows.Count)
-                mdecRec_Cnt = 1 '追加
 
                 ' With no rows, a message is shown and focus returns to the store field, or to the
                 ' date field when the store field is disabled. The progress is reset, and False

@@ -191,7 +191,7 @@ Public Class CsvTests
     <Fact>
     Public Sub CancelAndInputErrors_WriteNoFile()
         Cash(1, 20261102, 1, 1080, 80)
-        Dim messages As New List(Of String), totalled As New List(Of Integer), boxMessage As String = Nothing
+        Dim messages As New List(Of String), totalled As New List(Of Integer), boxMessage As String = Nothing, emptyMessage As String = Nothing
         RunProgram(Sub(dlg)
                        messages.Add(Export(dlg, "2026/11/02", "2026/11/02", Cancel))
                        For Each dateFrom As String In {"", "2026/02/30"}
@@ -206,10 +206,13 @@ Public Class CsvTests
                        dlg.txt店舗From.Text = "0"
                        AnswerMessageBox(Sub(text) boxMessage = text)
                        Export(dlg, "2026/11/02", "2026/11/02", "/proc/売上仕訳.csv")
+                       AnswerMessageBox(Sub(text) emptyMessage = text)
+                       Export(dlg, "2026/11/05", "2026/11/05")
                    End Sub)
         Assert.Equal({Msg(21), Msg(17), Msg(17), Msg(17)}, messages)
         Assert.Equal({0, 0, 0}, totalled)
         Assert.Equal(Msg(20), boxMessage)
+        Assert.Equal(Msg(15), emptyMessage)
         Assert.Empty(Directory.GetFiles(CsvDir))
     End Sub
 
