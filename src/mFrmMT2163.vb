@@ -650,6 +650,7 @@ Partial Public Class mFrmMT2163
                 Xml_Strm.Close()
 
                 Me.Close()
+                End
 
             End Try
 
