@@ -450,7 +450,7 @@ Partial Public Class mFrmMT2163
         ' Column names must stay in the same order as the item rows. Each name ends with a comma,
         ' so the header line also ends with one.
         strBuf = "OBCD001,CSJS001,CSJS002,CSJS003,"
-        strBuf = strBuf & "CSJS004,CSJS005,CSJS007,CSJS009, CSJS200,"
+        strBuf = strBuf & "CSJS004,CSJS005,CSJS007,CSJS009,CSJS200,"
         strBuf = strBuf & "CSJS201,CSJS202,CSJS203,CSJS204,CSJS205,"
         strBuf = strBuf & "CSJS206,CSJS207,CSJS208,CSJS209,CSJS210,CSJS213,"
         strBuf = strBuf & "CSJS214,CSJS216,CSJS217,CSJS218,CSJS300,CSJS301,"

@@ -269,7 +269,7 @@ Partial Public Class mFrmMT2163
         intDkubn = dRow("GDATA3")
         KEYS(0) = intTenpo
         KEYS(1) = intdate
-        KEYS(2) = 0
+        KEYS(2) = 900
         KEYS(3) = 0
         KEYS(4) = 1041
         KEYS(5) = intDkubn

@@ -584,6 +584,7 @@ Partial Public Class mFrmMT2163
                     frmSetup = New FrmOB0103_設定
 
                     frmSetup.ShowDialog()
+                    frmSetup.Dispose()
 
                     frmSetup = Nothing
 
@@ -610,6 +611,7 @@ Partial Public Class mFrmMT2163
                             gintPrintType = 1
 
                             FrmRptPrint.ShowDialog()
+                            FrmRptPrint.Dispose()
 
                             ' The report form is created once per call and dropped after one use.
                             FrmRptPrint = Nothing
@@ -635,6 +637,7 @@ Partial Public Class mFrmMT2163
                             gFrmプリント範囲.CntFP.Refresh()
 
                             FrmRptPrint.ShowDialog()
+                            FrmRptPrint.Dispose()
 
                             FrmRptPrint = Nothing
 
@@ -670,6 +673,7 @@ Partial Public Class mFrmMT2163
                                 gintPrintType = 3
 
                                 FrmRptPrint.ShowDialog()
+                                FrmRptPrint.Dispose()
                                 FrmRptPrint = Nothing
 
                             End If
