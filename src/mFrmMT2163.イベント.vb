@@ -21,7 +21,7 @@ Partial Public Class mFrmMT2163
         Dim i As Integer
         i = intI
 
-        gudt項目Data(i).mstrName = CType(strData(1), String)                               '各項目名
+        gudt項目Data(i).mstrName = strData(1)                                              '各項目名
         gudt項目Data(i).mintFlag = CType(strData(2), Integer)                              '各項目フラグ
         gudt項目Data(i).mintKey = CType(strData(3), Integer)                               '各キーのステータス
         gudt項目Data(i).mintPosX = CType(strData(4), Integer)                              '各ｎｎｓ（Ｘ座標）
@@ -31,7 +31,7 @@ Partial Public Class mFrmMT2163
         gudt項目Data(i).mintHome = CType(strData(8), Integer)                              '各ｎｎｓコントロール（項目きりかえ開始コントロール）
         gudt項目Data(i).mintOrder = CType(strData(9), Integer)                             '各ｎｎｓコントロール（項目きりかえ開始コントロール）
         gudt項目Data(i).mintNoteFlag = CType(strData(10), Integer)                         '各メモフラグ
-        gudt項目Data(i).mstrNoteContents = CType(strData(11), String)                      '各メモ欄標示内容
+        gudt項目Data(i).mstrNoteContents = strData(11)                                     '各メモ欄標示内容
 
         ' Field 12 is read only when mintFlag is 1. Any other flag stores 0, so that column may be
         ' blank on those rows.
@@ -44,16 +44,16 @@ Partial Public Class mFrmMT2163
         ' Row 16 keeps its initial values as strings, with only the TO value trimmed. Every other
         ' row parses fields 13 and 14 as Long, so they must be numeric.
         If intI = 16 Then
-            gudt項目Data(i).mstrInitFrom = CType(strData(13), String)                      '各初期値（ＦＲＯＭ）
-            gudt項目Data(i).mstrInitTo = CType(strData(14), String).Trim                   '各初期値（ＴＯ）
+            gudt項目Data(i).mstrInitFrom = strData(13)                                     '各初期値（ＦＲＯＭ）
+            gudt項目Data(i).mstrInitTo = strData(14).Trim                                   '各初期値（ＴＯ）
         Else
             gudt項目Data(i).mlngInitFrom = CType(strData(13), Long)                        '各初期値（ＦＲＯＭ）
             gudt項目Data(i).mlngInitTo = CType(strData(14), Long)                          '各初期値（ＴＯ）
         End If
         gudt項目Data(i).mintNnsMaxByte = CType(strData(15), Integer)                       '各バイト数
         gudt項目Data(i).mintCopyFlag = CType(strData(16), Integer)                         '各複写フラグ
-        gudt項目Data(i).mstrMemo1 = CType(strData(17), String)                             '各項目説明文
-        gudt項目Data(i).mstrMemo2 = CType(strData(18), String)                             '項目別説明文
+        gudt項目Data(i).mstrMemo1 = strData(17)                                            '各項目説明文
+        gudt項目Data(i).mstrMemo2 = strData(18)                                            '項目別説明文
     End Sub
 
 #End Region
@@ -68,15 +68,15 @@ Partial Public Class mFrmMT2163
         For i = 0 To strData.GetUpperBound(0)
             Select Case i
                 Case 0
-                    gudtCommandData(1).mstrConnand = CType(strData(0), String)              '実行ボタン
+                    gudtCommandData(1).mstrConnand = strData(0)                             '実行ボタン
                 Case 1
-                    gudtCommandData(2).mstrConnand = CType(strData(1), String)              '実行並び順ボタン
+                    gudtCommandData(2).mstrConnand = strData(1)                             '実行並び順ボタン
                 Case 2
-                    gudtCommandData(3).mstrConnand = CType(strData(2), String)              '実行その他ボタン
+                    gudtCommandData(3).mstrConnand = strData(2)                             '実行その他ボタン
                 Case 3
-                    gudtCommandData(4).mstrConnand = CType(strData(3), String)              '戻るボタン
+                    gudtCommandData(4).mstrConnand = strData(3)                             '戻るボタン
                 Case 4
-                    gudtCommandData(5).mstrConnand = CType(strData(4), String)              '閉じるボタン
+                    gudtCommandData(5).mstrConnand = strData(4)                             '閉じるボタン
             End Select
         Next
     End Sub
@@ -90,36 +90,36 @@ Partial Public Class mFrmMT2163
         Dim i As Integer
         i = intI
 
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm1 = CType(strData(1), String)              '各帳票ヘッダー項目名１
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm2 = CType(strData(2), String)              '各帳票ヘッダー項目名２
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm3 = CType(strData(3), String)              '各帳票ヘッダー項目名３
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm4 = CType(strData(4), String)              '各帳票ヘッダー項目名４
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm5 = CType(strData(5), String)              '各帳票ヘッダー項目名５
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm6 = CType(strData(6), String)              '各帳票ヘッダー項目名６
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm7 = CType(strData(7), String)              '各帳票ヘッダー項目名７
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm8 = CType(strData(8), String)              '各帳票ヘッダー項目名８
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm9 = CType(strData(9), String)              '各帳票ヘッダー項目名９
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm10 = CType(strData(10), String)            '各帳票ヘッダー項目名１０
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm11 = CType(strData(11), String)            '各帳票ヘッダー項目名１１
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm12 = CType(strData(12), String)            '各帳票ヘッダー項目名１２
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm13 = CType(strData(13), String)            '各帳票ヘッダー項目名１３
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm14 = CType(strData(14), String)            '各帳票ヘッダー項目名１４
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm15 = CType(strData(15), String)            '各帳票ヘッダー項目名１５
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm16 = CType(strData(16), String)            '各帳票ヘッダー項目名１６
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm17 = CType(strData(17), String)            '各帳票ヘッダー項目名１７
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm18 = CType(strData(18), String)            '各帳票ヘッダー項目名１８
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm19 = CType(strData(19), String)            '各帳票ヘッダー項目名１９
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm20 = CType(strData(20), String)            '各帳票ヘッダー項目名２０
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm21 = CType(strData(21), String)            '各帳票ヘッダー項目名２１
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm22 = CType(strData(22), String)            '各帳票ヘッダー項目名２２
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm23 = CType(strData(23), String)            '各帳票ヘッダー項目名２３
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm24 = CType(strData(24), String)            '各帳票ヘッダー項目名２４
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm25 = CType(strData(25), String)            '各帳票ヘッダー項目名２５
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm26 = CType(strData(26), String)            '各帳票ヘッダー項目名２６
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm27 = CType(strData(27), String)            '各帳票ヘッダー項目名２７
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm28 = CType(strData(28), String)            '各帳票ヘッダー項目名２８
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm29 = CType(strData(29), String)            '各帳票ヘッダー項目名２９
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm30 = CType(strData(30), String)            '各帳票ヘッダー項目名３０
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm1 = strData(1)                             '各帳票ヘッダー項目名１
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm2 = strData(2)                             '各帳票ヘッダー項目名２
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm3 = strData(3)                             '各帳票ヘッダー項目名３
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm4 = strData(4)                             '各帳票ヘッダー項目名４
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm5 = strData(5)                             '各帳票ヘッダー項目名５
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm6 = strData(6)                             '各帳票ヘッダー項目名６
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm7 = strData(7)                             '各帳票ヘッダー項目名７
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm8 = strData(8)                             '各帳票ヘッダー項目名８
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm9 = strData(9)                             '各帳票ヘッダー項目名９
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm10 = strData(10)                           '各帳票ヘッダー項目名１０
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm11 = strData(11)                           '各帳票ヘッダー項目名１１
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm12 = strData(12)                           '各帳票ヘッダー項目名１２
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm13 = strData(13)                           '各帳票ヘッダー項目名１３
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm14 = strData(14)                           '各帳票ヘッダー項目名１４
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm15 = strData(15)                           '各帳票ヘッダー項目名１５
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm16 = strData(16)                           '各帳票ヘッダー項目名１６
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm17 = strData(17)                           '各帳票ヘッダー項目名１７
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm18 = strData(18)                           '各帳票ヘッダー項目名１８
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm19 = strData(19)                           '各帳票ヘッダー項目名１９
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm20 = strData(20)                           '各帳票ヘッダー項目名２０
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm21 = strData(21)                           '各帳票ヘッダー項目名２１
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm22 = strData(22)                           '各帳票ヘッダー項目名２２
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm23 = strData(23)                           '各帳票ヘッダー項目名２３
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm24 = strData(24)                           '各帳票ヘッダー項目名２４
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm25 = strData(25)                           '各帳票ヘッダー項目名２５
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm26 = strData(26)                           '各帳票ヘッダー項目名２６
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm27 = strData(27)                           '各帳票ヘッダー項目名２７
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm28 = strData(28)                           '各帳票ヘッダー項目名２８
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm29 = strData(29)                           '各帳票ヘッダー項目名２９
+        gudt帳票ヘッダー項目Data(i).mstrHeaderNm30 = strData(30)                           '各帳票ヘッダー項目名３０
     End Sub
 
 #Region "イベント関連処理群３"
