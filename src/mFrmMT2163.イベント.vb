@@ -18,42 +18,40 @@ Partial Public Class mFrmMT2163
     ''' entries. Numeric fields go through CType, which throws on text that is not a number.
     ''' </summary>
     Private Sub sub各項目定義変換処理(ByVal strData() As String, ByVal intI As Integer)
-        Dim i As Integer
-        i = intI
 
-        gudt項目Data(i).mstrName = strData(1)                                              '各項目名
-        gudt項目Data(i).mintFlag = CType(strData(2), Integer)                              '各項目フラグ
-        gudt項目Data(i).mintKey = CType(strData(3), Integer)                               '各キーのステータス
-        gudt項目Data(i).mintPosX = CType(strData(4), Integer)                              '各ｎｎｓ（Ｘ座標）
-        gudt項目Data(i).mintPosY = CType(strData(5), Integer)                              '各ｎｎｓ（Ｙ座標）
-        gudt項目Data(i).mintIndex = CType(strData(6), Integer)                             '各コントロールグループ（index番号）
-        gudt項目Data(i).mintTabStop = CType(strData(7), Integer)                           '各コントロールグループ（index番号）
-        gudt項目Data(i).mintHome = CType(strData(8), Integer)                              '各ｎｎｓコントロール（項目きりかえ開始コントロール）
-        gudt項目Data(i).mintOrder = CType(strData(9), Integer)                             '各ｎｎｓコントロール（項目きりかえ開始コントロール）
-        gudt項目Data(i).mintNoteFlag = CType(strData(10), Integer)                         '各メモフラグ
-        gudt項目Data(i).mstrNoteContents = strData(11)                                     '各メモ欄標示内容
+        gudt項目Data(intI).mstrName = strData(1)                                              '各項目名
+        gudt項目Data(intI).mintFlag = CType(strData(2), Integer)                              '各項目フラグ
+        gudt項目Data(intI).mintKey = CType(strData(3), Integer)                               '各キーのステータス
+        gudt項目Data(intI).mintPosX = CType(strData(4), Integer)                              '各ｎｎｓ（Ｘ座標）
+        gudt項目Data(intI).mintPosY = CType(strData(5), Integer)                              '各ｎｎｓ（Ｙ座標）
+        gudt項目Data(intI).mintIndex = CType(strData(6), Integer)                             '各コントロールグループ（index番号）
+        gudt項目Data(intI).mintTabStop = CType(strData(7), Integer)                           '各コントロールグループ（index番号）
+        gudt項目Data(intI).mintHome = CType(strData(8), Integer)                              '各ｎｎｓコントロール（項目きりかえ開始コントロール）
+        gudt項目Data(intI).mintOrder = CType(strData(9), Integer)                             '各ｎｎｓコントロール（項目きりかえ開始コントロール）
+        gudt項目Data(intI).mintNoteFlag = CType(strData(10), Integer)                         '各メモフラグ
+        gudt項目Data(intI).mstrNoteContents = strData(11)                                     '各メモ欄標示内容
 
         ' Field 12 is read only when mintFlag is 1. Any other flag stores 0, so that column may be
         ' blank on those rows.
-        If gudt項目Data(i).mintFlag = 1 Then
-            gudt項目Data(i).mintToTxtFlag = CType(strData(12), Integer)
+        If gudt項目Data(intI).mintFlag = 1 Then
+            gudt項目Data(intI).mintToTxtFlag = CType(strData(12), Integer)
         Else
-            gudt項目Data(i).mintToTxtFlag = 0
+            gudt項目Data(intI).mintToTxtFlag = 0
         End If
 
         ' Row 16 keeps its initial values as strings, with only the TO value trimmed. Every other
         ' row parses fields 13 and 14 as Long, so they must be numeric.
         If intI = 16 Then
-            gudt項目Data(i).mstrInitFrom = strData(13)                                     '各初期値（ＦＲＯＭ）
-            gudt項目Data(i).mstrInitTo = strData(14).Trim                                   '各初期値（ＴＯ）
+            gudt項目Data(intI).mstrInitFrom = strData(13)                                     '各初期値（ＦＲＯＭ）
+            gudt項目Data(intI).mstrInitTo = strData(14).Trim                                   '各初期値（ＴＯ）
         Else
-            gudt項目Data(i).mlngInitFrom = CType(strData(13), Long)                        '各初期値（ＦＲＯＭ）
-            gudt項目Data(i).mlngInitTo = CType(strData(14), Long)                          '各初期値（ＴＯ）
+            gudt項目Data(intI).mlngInitFrom = CType(strData(13), Long)                        '各初期値（ＦＲＯＭ）
+            gudt項目Data(intI).mlngInitTo = CType(strData(14), Long)                          '各初期値（ＴＯ）
         End If
-        gudt項目Data(i).mintNnsMaxByte = CType(strData(15), Integer)                       '各バイト数
-        gudt項目Data(i).mintCopyFlag = CType(strData(16), Integer)                         '各複写フラグ
-        gudt項目Data(i).mstrMemo1 = strData(17)                                            '各項目説明文
-        gudt項目Data(i).mstrMemo2 = strData(18)                                            '項目別説明文
+        gudt項目Data(intI).mintNnsMaxByte = CType(strData(15), Integer)                       '各バイト数
+        gudt項目Data(intI).mintCopyFlag = CType(strData(16), Integer)                         '各複写フラグ
+        gudt項目Data(intI).mstrMemo1 = strData(17)                                            '各項目説明文
+        gudt項目Data(intI).mstrMemo2 = strData(18)                                            '項目別説明文
     End Sub
 
 #End Region
@@ -87,39 +85,37 @@ Partial Public Class mFrmMT2163
     ''' Header names come from strData(1) to strData(30), so each row needs at least 31 entries.
     ''' </summary>
     Private Sub sub帳票ヘッダー項目定義変換処理(ByVal strData() As String, ByVal intI As Integer)
-        Dim i As Integer
-        i = intI
 
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm1 = strData(1)                             '各帳票ヘッダー項目名１
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm2 = strData(2)                             '各帳票ヘッダー項目名２
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm3 = strData(3)                             '各帳票ヘッダー項目名３
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm4 = strData(4)                             '各帳票ヘッダー項目名４
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm5 = strData(5)                             '各帳票ヘッダー項目名５
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm6 = strData(6)                             '各帳票ヘッダー項目名６
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm7 = strData(7)                             '各帳票ヘッダー項目名７
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm8 = strData(8)                             '各帳票ヘッダー項目名８
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm9 = strData(9)                             '各帳票ヘッダー項目名９
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm10 = strData(10)                           '各帳票ヘッダー項目名１０
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm11 = strData(11)                           '各帳票ヘッダー項目名１１
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm12 = strData(12)                           '各帳票ヘッダー項目名１２
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm13 = strData(13)                           '各帳票ヘッダー項目名１３
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm14 = strData(14)                           '各帳票ヘッダー項目名１４
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm15 = strData(15)                           '各帳票ヘッダー項目名１５
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm16 = strData(16)                           '各帳票ヘッダー項目名１６
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm17 = strData(17)                           '各帳票ヘッダー項目名１７
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm18 = strData(18)                           '各帳票ヘッダー項目名１８
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm19 = strData(19)                           '各帳票ヘッダー項目名１９
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm20 = strData(20)                           '各帳票ヘッダー項目名２０
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm21 = strData(21)                           '各帳票ヘッダー項目名２１
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm22 = strData(22)                           '各帳票ヘッダー項目名２２
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm23 = strData(23)                           '各帳票ヘッダー項目名２３
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm24 = strData(24)                           '各帳票ヘッダー項目名２４
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm25 = strData(25)                           '各帳票ヘッダー項目名２５
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm26 = strData(26)                           '各帳票ヘッダー項目名２６
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm27 = strData(27)                           '各帳票ヘッダー項目名２７
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm28 = strData(28)                           '各帳票ヘッダー項目名２８
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm29 = strData(29)                           '各帳票ヘッダー項目名２９
-        gudt帳票ヘッダー項目Data(i).mstrHeaderNm30 = strData(30)                           '各帳票ヘッダー項目名３０
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm1 = strData(1)                             '各帳票ヘッダー項目名１
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm2 = strData(2)                             '各帳票ヘッダー項目名２
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm3 = strData(3)                             '各帳票ヘッダー項目名３
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm4 = strData(4)                             '各帳票ヘッダー項目名４
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm5 = strData(5)                             '各帳票ヘッダー項目名５
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm6 = strData(6)                             '各帳票ヘッダー項目名６
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm7 = strData(7)                             '各帳票ヘッダー項目名７
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm8 = strData(8)                             '各帳票ヘッダー項目名８
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm9 = strData(9)                             '各帳票ヘッダー項目名９
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm10 = strData(10)                           '各帳票ヘッダー項目名１０
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm11 = strData(11)                           '各帳票ヘッダー項目名１１
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm12 = strData(12)                           '各帳票ヘッダー項目名１２
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm13 = strData(13)                           '各帳票ヘッダー項目名１３
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm14 = strData(14)                           '各帳票ヘッダー項目名１４
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm15 = strData(15)                           '各帳票ヘッダー項目名１５
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm16 = strData(16)                           '各帳票ヘッダー項目名１６
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm17 = strData(17)                           '各帳票ヘッダー項目名１７
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm18 = strData(18)                           '各帳票ヘッダー項目名１８
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm19 = strData(19)                           '各帳票ヘッダー項目名１９
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm20 = strData(20)                           '各帳票ヘッダー項目名２０
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm21 = strData(21)                           '各帳票ヘッダー項目名２１
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm22 = strData(22)                           '各帳票ヘッダー項目名２２
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm23 = strData(23)                           '各帳票ヘッダー項目名２３
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm24 = strData(24)                           '各帳票ヘッダー項目名２４
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm25 = strData(25)                           '各帳票ヘッダー項目名２５
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm26 = strData(26)                           '各帳票ヘッダー項目名２６
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm27 = strData(27)                           '各帳票ヘッダー項目名２７
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm28 = strData(28)                           '各帳票ヘッダー項目名２８
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm29 = strData(29)                           '各帳票ヘッダー項目名２９
+        gudt帳票ヘッダー項目Data(intI).mstrHeaderNm30 = strData(30)                           '各帳票ヘッダー項目名３０
     End Sub
 
 #Region "イベント関連処理群３"
