@@ -82,8 +82,6 @@ Partial Public Class mFrmMT2163
         Dim WK4_67 As Long
         Dim WK5_67 As Long
         Dim WK6_67 As Long
-        Dim W_RHTAX1 As Long
-        Dim RHTAX As Decimal
         '
         Dim Wurikin As Decimal
         Dim WURIKING As Decimal
@@ -94,7 +92,6 @@ Partial Public Class mFrmMT2163
         Dim WBRUMO_RE5 As Decimal
         Dim WBRUMO_RE0 As Decimal
         Dim WTEN03 As Decimal
-        Dim WTAX As Decimal
         Dim lngTAX_CRE As Long = 0
         Dim lngTAX_KAKE As Long = 0
         Dim WURI_NYU As Decimal
@@ -942,8 +939,6 @@ Partial Public Class mFrmMT2163
                     WK4_67 = CLng((CDec(curRow("TEN04")) - WHTEN04) * 8 / 108)
                     WK5_67 = CLng((CDec(curRow("TEN05")) - WHTEN05) * 8 / 108)
                     WK6_67 = CLng((CDec(curRow("TEN06")) - WHTEN06) * 8 / 108)
-                    W_RHTAX1 = CLng(Int(CDec(curRow("HTEN01")) * 8 / 108))
-                    RHTAX = CDec(curRow("TEN01")) + CDec(curRow("TEN02")) + CDec(curRow("TEN03")) + CDec(curRow("TEN04")) + CDec(curRow("TEN05"))
                     ' 端数は現金分で調整
                     If WKIAZ10 <> WK1_67 + WK2_67 + WK3_67 + WK4_67 + WK5_67 + WK6_67 Then
                         ' Example: TAX is 1500, WK2_67 to WK6_67 add up to 700, and WK1_67 was
@@ -2792,7 +2787,6 @@ Partial Public Class mFrmMT2163
                                 wstrCSV_Rec = wstrCSV_Rec & " ,"
                                 wstrCSV_Rec = wstrCSV_Rec & " ,"
                                 WTEN03 = CDec(curRow("TEN03"))
-                                WTAX = CDec(curRow("TAX"))
                             Else
                                 ' With intSIME 15 the 0142 sub-account is the row's CCD followed
                                 ' by a blank; every other value writes 0.
@@ -2808,7 +2802,6 @@ Partial Public Class mFrmMT2163
                                 wstrCSV_Rec = wstrCSV_Rec & " ,"
                                 wstrCSV_Rec = wstrCSV_Rec & " ,"
                                 WTEN03 = CDec(curRow("TEN03"))
-                                WTAX = CDec(curRow("TAX"))
                             End If
                             ' Charge tax share: (TEN03 - WHTEN) * 8 / 108, rounded by CLng to the
                             ' nearest whole number. Example: TEN03 21600 with WHTEN 0 gives 1600.
@@ -2940,7 +2933,6 @@ Partial Public Class mFrmMT2163
                                     wstrCSV_Rec = wstrCSV_Rec & " ,"
                                     wstrCSV_Rec = wstrCSV_Rec & " ,"
                                     WTEN03 = CDec(curRow("TEN03"))
-                                    WTAX = CDec(curRow("TAX"))
                                 Else
                                     If intSIME = 15 Then
                                         wstrCSV_Rec = wstrCSV_Rec & "1901,"
@@ -2954,7 +2946,6 @@ Partial Public Class mFrmMT2163
                                     wstrCSV_Rec = wstrCSV_Rec & " ,"
                                     wstrCSV_Rec = wstrCSV_Rec & " ,"
                                     WTEN03 = CDec(curRow("TEN03"))
-                                    WTAX = CDec(curRow("TAX"))
                                 End If
                                 wstrCSV_Rec = wstrCSV_Rec & " ,"
                                 wstrCSV_Rec = wstrCSV_Rec & " ,"

@@ -122,7 +122,6 @@ Partial Public Class mFrmMT2163
 
 #Region " テキスト処理群 "
     Public Sub gFrmプリント範囲_TxtIn(ByVal e As System.Int32)
-        Dim i As Integer = e
 
     End Sub
 
@@ -335,7 +334,6 @@ Partial Public Class mFrmMT2163
 #Region " ＣＳＶ書出処理 "
     Private Sub subＣＳＶ書出処理()
 
-        Dim strFile As String       'ＣＳＶファイル名
         Dim ｉntStatus As Integer   'ファイル存在チェック
 
         'フォームの項目印字
@@ -366,7 +364,6 @@ Partial Public Class mFrmMT2163
         'ファイルの存在チェック
         Call gobjCommDB.pfcCSV_Write_Main()
 
-        strFile = gobjCommDB.mstrCSV_Write_File_Name
         ｉntStatus = gobjCommDB.mintCSV_Write_Status
 
         Select Case ｉntStatus
@@ -425,10 +422,6 @@ Partial Public Class mFrmMT2163
     ''' </summary>
     Private Function fncCSV_Write_Head() As Boolean
 
-        Dim strBuf As String = ""               '２〜フィールド　タイトル
-
-        strBuf = Replace("", ",", "")      '先頭の「,」を省く
-
         '３行目の出力
         If fncCSV_Write_Title() = True Then
             fncCSV_Write_Head = True
@@ -440,8 +433,6 @@ Partial Public Class mFrmMT2163
     Private Function fncCSV_Write_Title() As Boolean
 
         Dim strBuf As String = ""               '２〜フィールド　タイトル
-
-        strBuf = ""
 
         ' Column names must stay in the same order as the item rows. Each name ends with a comma,
         ' so the header line also ends with one.

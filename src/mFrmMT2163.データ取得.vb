@@ -525,18 +525,10 @@ Partial Public Class mFrmMT2163
     Private Sub SubMain_Date_set(ByVal intTenpo As Integer, ByVal INTREGNO As Integer, ByVal lngCcd As Long, ByVal lngdenp As Long, ByVal intDKubn As Integer, ByVal intdate As Integer)
 
 
-        Dim DATE_S As Date
-        Dim DATE_E As Date
-        Dim intfrom As Integer
-        Dim intTo As Integer
         Dim DATE_WORK As Date
 
         ' An eight-digit yyyyMMdd integer formatted with 0000/00/00 becomes yyyy/MM/dd text, which
         ' CDate parses. A date that does not exist throws.
-        DATE_S = CDate(Format(gobj日付管理.mintStart月日付, "0000/00/00"))
-        DATE_E = CDate(Format(gobj日付管理.mintEnd月日付, "0000/00/00"))
-        intfrom = gobj日付管理.mintStart月日付
-        intTo = gobj日付管理.mintEnd月日付
         DATE_WORK = CDate(Format(intdate, "0000/00/00"))
 
         Dim dtb行 As DataRow = gdtbMain.NewRow
@@ -705,8 +697,6 @@ Partial Public Class mFrmMT2163
 
         End With
 
-        e = 0
-
     End Sub
 
     Private Function fnc実行条件チェック() As Boolean
@@ -871,7 +861,6 @@ Partial Public Class mFrmMT2163
 
         gobjCommDB.pfcCSV_Write_Main()
 
-        Dim strFileName As String = gobjCommDB.mstrCSV_Write_File_Name
         Dim intStatus As Integer = gobjCommDB.mintCSV_Write_Status
 
         Select Case intStatus
