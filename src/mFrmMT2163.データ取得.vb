@@ -28,10 +28,7 @@ Partial Public Class mFrmMT2163
                 .CntFP.mcntFPintPbar(1) = 2
                 .CntFP.cntsubFP_Disp(6)
 
-                Dim FRM As Frm集計合計.mFrm集計合計
-                FRM = gFrm集計合計
-
-                With FRM 'Frm集計合計.mFrm集計合計
+                With gFrm集計合計
                     ' Every pass uses the same shared totals form. Each pass starts with this
                     ' call, then the common items, then its own settings. The pass-specific lines
                     ' must stay after the common items call, because that call writes the same
@@ -94,10 +91,7 @@ Partial Public Class mFrmMT2163
                 .CntFP.mcntFPintPbar(1) = 3
                 .CntFP.cntsubFP_Disp(6)
 
-                Dim FRM As Frm集計合計.mFrm集計合計
-                FRM = gFrm集計合計
-
-                With FRM 'Frm集計合計.mFrm集計合計
+                With gFrm集計合計
                     .subPara_new()
                     .gintDataTableNo = 1
                     .gintBaraType = 0
@@ -160,10 +154,7 @@ Partial Public Class mFrmMT2163
                 .CntFP.mcntFPintPbar(1) = 3
                 .CntFP.cntsubFP_Disp(6)
 
-                Dim FRM As Frm集計合計.mFrm集計合計
-                FRM = gFrm集計合計
-
-                With FRM 'Frm集計合計.mFrm集計合計
+                With gFrm集計合計
                     .subPara_new()
                     .gintDataTableNo = 1
                     .gintBaraType = 0
@@ -217,10 +208,7 @@ Partial Public Class mFrmMT2163
                 .CntFP.mcntFPintPbar(1) = 4
                 .CntFP.cntsubFP_Disp(6)
 
-                Dim FRM As Frm集計合計.mFrm集計合計
-                FRM = gFrm集計合計
-
-                With FRM 'Frm集計合計.mFrm集計合計
+                With gFrm集計合計
                     .subPara_new()
                     .gintDataTableNo = 1
                     .gintBaraType = 0
@@ -260,10 +248,7 @@ Partial Public Class mFrmMT2163
                 .CntFP.mcntFPintPbar(1) = 5
                 .CntFP.cntsubFP_Disp(6)
 
-                Dim FRM As Frm集計合計.mFrm集計合計
-                FRM = gFrm集計合計
-
-                With FRM 'Frm集計合計.mFrm集計合計
+                With gFrm集計合計
                     .subPara_new()
                     .gintDataTableNo = 1
                     .gintBaraType = 0
@@ -305,10 +290,7 @@ Partial Public Class mFrmMT2163
                 .CntFP.mcntFPintPbar(1) = 6
                 .CntFP.cntsubFP_Disp(6)
 
-                Dim FRM As Frm集計合計.mFrm集計合計
-                FRM = gFrm集計合計
-
-                With FRM 'Frm集計合計.mFrm集計合計
+                With gFrm集計合計
                     .subPara_new()
                     .gintDataTableNo = 1
                     .gintBaraType = 0
@@ -730,11 +712,7 @@ Partial Public Class mFrmMT2163
         ' Adds the store and register conditions shared by all passes. The store condition is left
         ' untouched when item 1's flag is 0, and the register condition is left untouched unless
         ' item 15's flag is 1.
-        Dim FRM As Frm集計合計.mFrm集計合計
-
-        FRM = gFrm集計合計 ' loc Frm集計合計.mFrm集計合計
-
-        With FRM
+        With gFrm集計合計
 
             '----------------------------------------------------------------------------------
             '店舗条件（範囲店舗の設定）
@@ -803,15 +781,11 @@ Partial Public Class mFrmMT2163
         Dim lngCnt As Integer
         Dim lngMAX_Tenpo As Integer
 
-        Dim FRM As Frm集計合計.mFrm集計合計
-
         lngMAX_Tenpo = gFrmプリント範囲.gFrm店舗選択.mintTenpo_Max
-
-        FRM = gFrm集計合計
 
         lngCnt = -1
 
-        With FRM
+        With gFrm集計合計
 
             .gPara基本(3).blnWhereFlag = True
             ' Starts from an empty array. With nothing ticked, the list stays empty and the count
