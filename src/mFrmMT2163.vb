@@ -250,7 +250,7 @@ Partial Public Class mFrmMT2163
         '担当者退避
         glngIni担当者 = gobjCommDB.Xml初期設定.Xml担当者
         '複数起動可否
-        gintInt複数起動 = gobjCommDB.Xml初期設定.Xml複数起動
+        gintIni複数起動 = gobjCommDB.Xml初期設定.Xml複数起動
         'オラクルパスワード退避
         gstrIniオラクル = gobjCommDB.Xml初期設定.Xmlオラクル
 

@@ -304,7 +304,7 @@ Partial Public Class mFrmMT2163
 
 #End Region
 
-#Region " コーヒイベントイベント関連 "
+#Region " フォーカス取得イベント関連 "
 
     Public Sub gFrmプリント範囲_Got(ByVal e As System.Int32)
 
@@ -334,7 +334,7 @@ Partial Public Class mFrmMT2163
 #Region " ＣＳＶ書出処理 "
     Private Sub subＣＳＶ書出処理()
 
-        Dim ｉntStatus As Integer   'ファイル存在チェック
+        Dim intStatus As Integer   'ファイル存在チェック
 
         'フォームの項目印字
         With gobjCommDB
@@ -364,9 +364,9 @@ Partial Public Class mFrmMT2163
         'ファイルの存在チェック
         Call gobjCommDB.pfcCSV_Write_Main()
 
-        ｉntStatus = gobjCommDB.mintCSV_Write_Status
+        intStatus = gobjCommDB.mintCSV_Write_Status
 
-        Select Case ｉntStatus
+        Select Case intStatus
             Case 0
                 '（正常、所定の処理が実行された）時の処理
 

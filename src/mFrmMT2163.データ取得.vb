@@ -642,7 +642,7 @@ Partial Public Class mFrmMT2163
                             gFrmプリント範囲.CntFP.cntsubFP_Disp(5)
                             ' For PDF, the report form opens only when the save step returns
                             ' status 0.
-                            intRtn = subPDFFile_Out()
+                            intRtn = fncPDFFile_Out()
                             If intRtn = 0 Then
                                 gintPrintType = 3
 
@@ -818,7 +818,7 @@ Partial Public Class mFrmMT2163
     ''' Sets up the shared file writer for a PDF save and shows the matching message. Returns its
     ''' status, where 0 lets the caller produce the PDF.
     ''' </summary>
-    Private Function subPDFFile_Out() As Integer
+    Private Function fncPDFFile_Out() As Integer
 
         ' Full-width and half-width spaces are removed from the title, for both the dialog title
         ' and the default file name.

@@ -76,10 +76,10 @@ Partial Public Class mFrmMT2163
     ''' <summary>
     ''' Finds or creates the summary row for one source row, then adds its amounts by type.
     ''' </summary>
-    Private Sub subRow_Syori(ByVal intTYpe As Integer, ByVal dROW As DataRow)
+    Private Sub subRow_Syori(ByVal intType As Integer, ByVal dROW As DataRow)
         '機能      : レジ、商品項目更新処理　伝票単位更新
         Dim KEYS(5) As Object
-        Dim obgRow As DataRow
+        Dim objRow As DataRow
 
         ' Option Strict is Off, so these columns are converted implicitly; a DBNull value throws
         ' instead of becoming 0.
@@ -89,9 +89,9 @@ Partial Public Class mFrmMT2163
         gItemData.lngCcd = dROW("GKAYKU")
         ' Types 6 and 5 force register numbers 960 and 950, both at or above 900, so their rows
         ' always take the accounting-register key branch below, whatever GREGNO held.
-        If intTYpe = 6 Then
+        If intType = 6 Then
             gItemData.intRegno = 960
-        ElseIf intTYpe = 5 Then
+        ElseIf intType = 5 Then
             gItemData.intRegno = 950
         End If
 
@@ -128,8 +128,8 @@ Partial Public Class mFrmMT2163
             KEYS(5) = gItemData.intDKubn
         End If
 
-        obgRow = gdtbMain.Rows.Find(KEYS)
-        If obgRow Is Nothing Then
+        objRow = gdtbMain.Rows.Find(KEYS)
+        If objRow Is Nothing Then
             If gItemData.intRegno < 900 Then
                 Call SubMain_Date_set(gItemData.intTenpo, 0, gItemData.lngCcd, gItemData.lngDenp, gItemData.intDKubn, gItemData.intDate)
             Else
@@ -138,15 +138,15 @@ Partial Public Class mFrmMT2163
 
             ' SubMain_Date_set must add a row whose six key values match KEYS; if the second
             ' lookup still fails, this row's amounts are dropped without notice.
-            obgRow = gdtbMain.Rows.Find(KEYS)
-            If obgRow Is Nothing Then
+            objRow = gdtbMain.Rows.Find(KEYS)
+            If objRow Is Nothing Then
                 Exit Sub
             Else
-                Call subMain_Update(intTYpe, obgRow, dROW)
+                Call subMain_Update(intType, objRow, dROW)
             End If
         Else
 
-            Call subMain_Update(intTYpe, obgRow, dROW)
+            Call subMain_Update(intType, objRow, dROW)
 
         End If
 
