@@ -376,7 +376,6 @@ Partial Public Class mFrmMT2163
             mdecRec_Cnt = 0
 
             gdtbTenpo_Sub.Clear()
-            'ステップ１
 
             gdtbMain.Clear()
 

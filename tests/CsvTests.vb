@@ -1,7 +1,7 @@
 Imports OB0103
 Imports Frmプリント範囲
 
-''' <summary>Issue 3: F12 実行 writes the sales journal CSV.</summary>
+''' <summary>F12 実行 writes the sales journal CSV.</summary>
 Public Class CsvTests
 
     Private ReadOnly CsvDir As String = Path.Combine(Path.GetTempPath(), "ob0103_test")

@@ -1,6 +1,6 @@
 Imports Frm店舗選択
 
-''' <summary>Issue 6: store free selection and season selection.</summary>
+''' <summary>Store free selection and season selection.</summary>
 Public Class SelectionTests
 
     Public Sub New()

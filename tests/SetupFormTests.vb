@@ -1,6 +1,6 @@
 Imports OB0103
 
-''' <summary>Issue 4: Shift+F5 設定 edits the screen definition.</summary>
+''' <summary>Shift+F5 設定 edits the screen definition.</summary>
 Public Class SetupFormTests
 
     Public Sub New()

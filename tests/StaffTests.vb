@@ -1,4 +1,4 @@
-''' <summary>Issue 5: Shift+F1 担当者 changes the staff on duty.</summary>
+''' <summary>Shift+F1 担当者 changes the staff on duty.</summary>
 Public Class StaffTests
 
     Public Sub New()

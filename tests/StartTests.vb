@@ -1,7 +1,7 @@
 Imports OB0103
 Imports Frmプリント範囲
 
-''' <summary>Issue 2: start, the range dialog as the definition lays it out, and F1.</summary>
+''' <summary>Start, the range dialog as the definition lays it out, and F1.</summary>
 Public Class StartTests
 
     Public Sub New()
